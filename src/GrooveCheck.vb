@@ -12,7 +12,7 @@ Public Class GrooveCheck
             If validUrl.StartsWith("file:\") Then
                 validUrl = validUrl.Substring(6)
             ElseIf validUrl.StartsWith("file:///") Then
-                validUrl = validUrl.Substring(8)
+                validUrl = New Uri(validUrl).LocalPath
             End If
             Dim stream As FileStream
             stream = File.OpenRead(validUrl)
