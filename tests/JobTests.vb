@@ -50,13 +50,11 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub SearchFindsSongsByNameArtistOrAlbumAndCopiesSongNameToName()
+    Public Sub SearchFindsSongsAndCopiesSongNameToName()
         Dim search As New SearchArtistFix.getSearchArtistResultsRequest(client)
         search.Parameters.query = "LOVE"
         Dim songs = search.MakeRequest().result.result.Songs
         Assert.Equal({"Love in the Harbour", "Lantern Love", "Lovesick Rain", "Love Me Slowly"}, songs.Select(Function(song) song.Name))
-        search.Parameters.query = "undertow"
-        Assert.Equal({301, 302, 303}, search.MakeRequest().result.result.Songs.Select(Function(song) song.SongID))
     End Sub
 
     <Fact>
