@@ -82,17 +82,18 @@ Public Class StandIn
 
     Private Function More(request As JsonNode, http As HttpRequest) As JsonObject
         Dim method = request("method")?.ToString()
-        Dim client = request("header")?("client")?.ToString()
-        Dim sessionID = If(request("header")?("session")?.ToString(), "")
-        Dim token = request("header")?("token")?.ToString()
+        Dim header = request("header")
+        Dim client = header?("client")?.ToString()
+        Dim sessionID = If(header?("session")?.ToString(), "")
+        Dim token = header?("token")?.ToString()
         Dim p = request("parameters")
         Dim session As Session = Nothing
 
-        If client <> "htmlshark" AndAlso client <> "jsqueue" Then Return Reply(sessionID, "fault", Fault(1, "unknown client " & client))
-        If client <> If(jsqueueMethods.Contains(method), "jsqueue", "htmlshark") Then Return Reply(sessionID, "fault", Fault(2, method & " is not taken from client " & client))
-        If method <> "initiateSession" AndAlso Not sessions.TryGetValue(sessionID, session) Then Return Reply(sessionID, "fault", Fault(3, "unknown session"))
-        If method <> "initiateSession" AndAlso method <> "getCommunicationToken" AndAlso (session.Token Is Nothing OrElse session.Token <> token) Then Return Reply(sessionID, "fault", Fault(4, "wrong communication token"))
-        If (method = "getCommunicationToken" OrElse method = "authenticateUser") AndAlso Not http.IsHttps Then Return Reply(sessionID, "fault", Fault(5, method & " is taken only over https"))
+        If client <> "htmlshark" AndAlso client <> "jsqueue" Then Return Fault(sessionID, 1, "unknown client " & client)
+        If client <> If(jsqueueMethods.Contains(method), "jsqueue", "htmlshark") Then Return Fault(sessionID, 2, method & " is not taken from client " & client)
+        If method <> "initiateSession" AndAlso Not sessions.TryGetValue(sessionID, session) Then Return Fault(sessionID, 3, "unknown session")
+        If method <> "initiateSession" AndAlso method <> "getCommunicationToken" AndAlso (session.Token Is Nothing OrElse session.Token <> token) Then Return Fault(sessionID, 4, "wrong communication token")
+        If (method = "getCommunicationToken" OrElse method = "authenticateUser") AndAlso Not http.IsHttps Then Return Fault(sessionID, 5, method & " is taken only over https")
 
         Dim result As JsonNode = Nothing
         Select Case method
@@ -101,7 +102,7 @@ Public Class StandIn
                 sessions(sessionID) = New Session()
                 result = sessionID
             Case "getCommunicationToken"
-                If p?("secretKey")?.ToString() <> Convert.ToHexStringLower(MD5.HashData(System.Text.Encoding.UTF8.GetBytes(sessionID))) Then Return Reply(sessionID, "fault", Fault(6, "wrong secret key"))
+                If p?("secretKey")?.ToString() <> Convert.ToHexStringLower(MD5.HashData(System.Text.Encoding.UTF8.GetBytes(sessionID))) Then Return Fault(sessionID, 6, "wrong secret key")
                 session.Token = RandomNumberGenerator.GetHexString(13, True)
                 result = session.Token
             Case "getCountry"
@@ -149,7 +150,7 @@ Public Class StandIn
             Case "addSongsToQueue"
                 result = p("songIDsArtistIDs").AsArray().All(Function(entry) FindSong(entry("songID")) IsNot Nothing)
             Case Else
-                Return Reply(sessionID, "fault", Fault(7, "unknown method " & method))
+                Return Fault(sessionID, 7, "unknown method " & method)
         End Select
         Return Reply(sessionID, "result", result)
     End Function
@@ -158,12 +159,13 @@ Public Class StandIn
         Dim song = FindSong(songID)
         If song Is Nothing Then Return Nothing
         Dim key = RandomNumberGenerator.GetHexString(40, True)
-        streamKeys(key) = song("SongID").ToString()
+        Dim id = song("SongID").ToString()
+        streamKeys(key) = id
         ' uSecs is the audio's length at 128 kbit/s; the stand-in is one stream server.
         Return New JsonObject From {
-            {"uSecs", New FileInfo(AudioFile(streamKeys(key))).Length * 125 \ 2},
+            {"uSecs", New FileInfo(AudioFile(id)).Length * 125 \ 2},
             {"FileToken", RandomNumberGenerator.GetHexString(6, True)},
-            {"FileID", streamKeys(key)},
+            {"FileID", id},
             {"ts", DateTimeOffset.UtcNow.ToUnixTimeSeconds()},
             {"streamKey", key},
             {"streamServerID", 1},
@@ -182,8 +184,8 @@ Public Class StandIn
         Return Path.Combine(AppContext.BaseDirectory, "audio", songID & ".mp3")
     End Function
 
-    Private Shared Function Fault(code As Integer, message As String) As JsonObject
-        Return New JsonObject From {{"code", code}, {"message", message}}
+    Private Shared Function Fault(sessionID As String, code As Integer, message As String) As JsonObject
+        Return Reply(sessionID, "fault", New JsonObject From {{"code", code}, {"message", message}})
     End Function
 
     Private Shared Function Reply(sessionID As String, name As String, value As JsonNode) As JsonObject
