@@ -65,12 +65,12 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub FavoritesGiveTheUsersAlbumsOrSongs()
+    Public Sub FavoritesGiveTheUsersSongsOrAlbums()
         Dim favorites As New getFavorites.getFavoritesResultsRequest(client)
         favorites.Parameters.userID = "42"
-        Assert.Equal({"Night Ferry", "Lanterns", "Orchard Lights"}, SongNames(favorites.MakeRequest().result))
-        favorites.Parameters.ofWhat = "Songs"
         Assert.Equal({"Love in the Harbour", "Lantern Love", "Lovesick Rain"}, SongNames(favorites.MakeRequest().result))
+        favorites.Parameters.ofWhat = "Albums"
+        Assert.Equal({"Night Ferry", "Lanterns", "Orchard Lights"}, SongNames(favorites.MakeRequest().result))
     End Sub
 
     <Fact>

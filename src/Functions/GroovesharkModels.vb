@@ -673,9 +673,9 @@ Public Class getFavorites
     Public Class getFavoritesResultsParams
         Public userID As String
         ''' <summary>
-        ''' Defaults to "Albums" unless the caller sets another value.
+        ''' Defaults to "Songs" unless the caller sets another value.
         ''' </summary>
-        Public ofWhat As String = "Albums"
+        Public ofWhat As String = "Songs"
     End Class
 
 #End Region
