@@ -1,4 +1,4 @@
-Public Class JobTests
+Public Class RequestTests
     Implements IClassFixture(Of StandInFixture)
 
     Private ReadOnly client As GroovesharkClient = StandInFixture.NewClient()

@@ -1,4 +1,4 @@
-Public Class RuleTests
+Public Class RefusalTests
     Implements IClassFixture(Of StandInFixture)
 
     <Fact>
